@@ -47,8 +47,8 @@ Public Class Body
             ' The roll is 1–100, plus 5, plus one per 100 points of lost body health. Example:
             ' MaxHealth 1000 and BodyHealth 400 add 11.
             Dim RanVar5 As Single = CInt(System.Math.Floor(100 * Rnd())) + 1 + ((Main.CurVeh.MaxHealth - Main.CurVeh.BodyHealth) / 100) + 5
-            Select Case RanVar5
-                Case RanVar5 > 50
+            Select Case True
+                Case RanVar5 > 50 And RanVar5 <= 90
                     Main.CurVeh.SteeringScale = Main.CurVeh.SteeringScale - CInt(System.Math.Floor(3 * Rnd())) + -1
                     TiresBehavior.DecForceMod(1)
                 Case RanVar5 > 90

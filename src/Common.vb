@@ -217,7 +217,7 @@ Public Class INIUsing
     ''' Object, so callers convert on assignment.
     ''' </summary>
     Public Shared Function FromINI(InputGrp As String, InputPar As String)
-        Dim CONFIG_FILE As New IO.StreamReader(".\Scripts\TiresHealth.ini", Text.Encoding.UTF8)
+        Dim CONFIG_FILE As New IO.StreamReader(".\Scripts\TiresHealth.ini", System.Text.Encoding.UTF8)
         Dim LineString As String
 
         Dim ToOutput As String = "NULL"
@@ -258,7 +258,7 @@ Public Class INIUsing
     End Function
 
     Public Shared Sub ToINI(InputGrp As String, InputPar As String, ParVal As String)
-        Dim CONFIG_FILE As New IO.StreamReader(".\Scripts\TiresHealth.ini", Text.Encoding.UTF8)
+        Dim CONFIG_FILE As New IO.StreamReader(".\Scripts\TiresHealth.ini", System.Text.Encoding.UTF8)
         Dim INIString As String = CONFIG_FILE.ReadToEnd
         CONFIG_FILE.Close()
         Dim a As Integer

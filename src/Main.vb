@@ -123,7 +123,7 @@ Public Class Main
 
         ' Body and suspension updates run only for car models.
         If CurVeh.Model.IsCar Then
-            Body.b()
+            Body.NeonAndFlhtRear()
             Suspension.ShocksNsprings()
         End If
 
@@ -140,15 +140,14 @@ Public Class Main
     ''' in a vehicle. Every match calls Menus.MainStore.
     ''' </summary>
     Public Shared Sub tires_selling_spots()
+        RehealthSpot = False
+        RehealthToggle = False
+        StoreToggle = False
         If Game.Player.Character.Position.DistanceTo(New Vector3(-362.61, -122.29, 38.34)) < 10 And Game.Player.Character.IsInVehicle() Then
             RehealthSpot = True
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(918.01, 3566.19, 33.2)) < 5 And Game.Player.Character.IsInVehicle() Then
@@ -156,10 +155,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(258.82, 2588.81, 44.39)) < 4 And Game.Player.Character.IsInVehicle() Then
@@ -167,10 +162,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(1182.77, 2652.44, 37.25)) < 10 And Game.Player.Character.IsInVehicle() Then
@@ -178,10 +169,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(1216.27, -3001.27, 5.52)) < 12 And Game.Player.Character.IsInVehicle() Then
@@ -189,50 +176,30 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
         If Game.Player.Character.Position.DistanceTo(New Vector3(2563, 366.9, 107.64)) < 8 And Game.Player.Character.IsInVehicle() Then
             RehealthSpot = True
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
         If Game.Player.Character.Position.DistanceTo(New Vector3(131.85, 6628.52, 30.87)) < 8 And Game.Player.Character.IsInVehicle() Then
             RehealthSpot = True
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
         If Game.Player.Character.Position.DistanceTo(New Vector3(-2078.48, -331.72, 12.32)) < 10 And Game.Player.Character.IsInVehicle() Then
             RehealthSpot = True
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
         If Game.Player.Character.Position.DistanceTo(New Vector3(-1423.93, 437.67, 35.12)) < 6 And Game.Player.Character.IsInVehicle() Then
             RehealthSpot = True
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(-728.97, -909.37, 18.19)) < 8 And Game.Player.Character.IsInVehicle() Then
@@ -240,10 +207,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(1774, 3336, 40.55)) < 9 And Game.Player.Character.IsInVehicle() Then
@@ -251,10 +214,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         If Game.Player.Character.Position.DistanceTo(New Vector3(2530, 2617, 37.23)) < 9 And Game.Player.Character.IsInVehicle() Then
@@ -262,10 +221,6 @@ Public Class Main
             RehealthToggle = True
             StoreToggle = True
             Menus.MainStore()
-        Else
-            RehealthSpot = False
-            RehealthToggle = False
-            StoreToggle = False
         End If
 
         Select Case Game.Player.Character.Position.Around(50)

@@ -32,10 +32,11 @@ Public Class Menus
     ''' <summary>
     ''' Builds every menu's items once. Item order is the CurrentSelection index that MainStore
     ''' branches on, so reordering or inserting an AddItem line changes what each choice buys or
-    ''' opens. AddItem appends, so a second call would add every item again. The brake info labels
+    ''' opens. A later call returns at once, so no item is added twice. The brake info labels
     ''' read Main.CurVeh, so it has to be set before this runs.
     ''' </summary>
     Public Shared Sub MenuStart()
+        If MainM.MenuItems.Count > 0 Then Return
         ' Indexes 0 to 3 open menus 1, 2, 3 and 5. Body uses 5 because 4 is the brakes menu.
         MainM.AddItem(New UIMenuItem("Tires"))
         MainM.AddItem(New UIMenuItem("Engine"))

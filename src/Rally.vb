@@ -8,7 +8,7 @@ Imports Rally.Timer
 Imports Rally.RallyRaces
 
 Public Class Rally
-    Inherits Script
+    Inherits GTA.Script
 
     Public Sub New()
         AddHandler Tick, AddressOf RallyMain

@@ -380,27 +380,25 @@ Public Class TiresBehavior
     Public Shared Sub Tire2LBeh(Optional TurnForce As Integer = 0)
         AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale > 0.1 Or AngleY > 5) Then
-            ' Reads Tire1Health, so the band is taken from the same value as in the other three
-            ' tire methods.
-            If (Tire1Health < 210 And Tire1Health > 180) Then
+            If (Tire2Health < 210 And Tire2Health > 180) Then
                 Forces(1, "T")
                 Forces(TurnForce + 1, "L")
-            ElseIf ((Tire1Health < 180) And (Tire1Health > 150))
+            ElseIf ((Tire2Health < 180) And (Tire2Health > 150))
                 Forces(2, "T")
                 Forces(TurnForce + 1, "L")
-            ElseIf ((Tire1Health < 150) And (Tire1Health > 120))
+            ElseIf ((Tire2Health < 150) And (Tire2Health > 120))
                 Forces(3, "T")
                 Forces(TurnForce, "L")
-            ElseIf ((Tire1Health < 120) And (Tire1Health > 90))
+            ElseIf ((Tire2Health < 120) And (Tire2Health > 90))
                 Forces(4, "T")
                 Forces(TurnForce - 1, "L")
-            ElseIf ((Tire1Health < 90) And (Tire1Health > 60))
+            ElseIf ((Tire2Health < 90) And (Tire2Health > 60))
                 Forces(5, "T")
                 Forces(TurnForce - 1, "R")
-            ElseIf ((Tire1Health < 60) And (Tire1Health > 30))
+            ElseIf ((Tire2Health < 60) And (Tire2Health > 30))
                 Forces(6, "T")
                 Forces(TurnForce, "R")
-            ElseIf ((Tire1Health < 30) And (Tire1Health > 0))
+            ElseIf ((Tire2Health < 30) And (Tire2Health > 0))
                 Forces(7, "T")
                 Forces(TurnForce + 1, "R")
             End If
@@ -415,27 +413,27 @@ Public Class TiresBehavior
     Public Shared Sub Tire3RBeh(Optional TurnForce As Integer = 0)
         AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale < -0.1 Or AngleY < -5) Then
-            If (Tire1Health < 210 And Tire1Health > 180) Then
+            If (Tire3Health < 210 And Tire3Health > 180) Then
                 Forces(1, "T")
                 Forces(TurnForce + 1, "R")
-            ElseIf ((Tire1Health < 180) And (Tire1Health > 150))
+            ElseIf ((Tire3Health < 180) And (Tire3Health > 150))
                 Forces(2, "T")
                 Forces(TurnForce, "R")
-            ElseIf ((Tire1Health < 150) And (Tire1Health > 120))
+            ElseIf ((Tire3Health < 150) And (Tire3Health > 120))
                 Forces(3, "T")
                 ' With TurnForce 0 this is -1 and pushes nothing. With TurnForce 1 (hard) it is
                 ' zero and also pushes nothing.
                 Forces(TurnForce - 1, "R")
-            ElseIf ((Tire1Health < 120) And (Tire1Health > 90))
+            ElseIf ((Tire3Health < 120) And (Tire3Health > 90))
                 Forces(4, "T")
                 Forces(TurnForce, "L")
-            ElseIf ((Tire1Health < 90) And (Tire1Health > 60))
+            ElseIf ((Tire3Health < 90) And (Tire3Health > 60))
                 Forces(5, "T")
                 Forces(TurnForce + 1, "L")
-            ElseIf ((Tire1Health < 60) And (Tire1Health > 30))
+            ElseIf ((Tire3Health < 60) And (Tire3Health > 30))
                 Forces(6, "T")
                 Forces(TurnForce + 2, "L")
-            ElseIf ((Tire1Health < 30) And (Tire1Health > 0))
+            ElseIf ((Tire3Health < 30) And (Tire3Health > 0))
                 Forces(7, "T")
                 Forces(TurnForce + 3, "L")
             End If
@@ -448,25 +446,25 @@ Public Class TiresBehavior
     Public Shared Sub Tire4LBeh(Optional TurnForce As Integer = 0)
         AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale > 0.1 Or AngleY > 5) Then
-            If (Tire1Health < 210 And Tire1Health > 180) Then
+            If (Tire4Health < 210 And Tire4Health > 180) Then
                 Forces(1, "T")
                 Forces(TurnForce + 1, "L")
-            ElseIf ((Tire1Health < 180) And (Tire1Health > 150))
+            ElseIf ((Tire4Health < 180) And (Tire4Health > 150))
                 Forces(2, "T")
                 Forces(TurnForce, "L")
-            ElseIf ((Tire1Health < 150) And (Tire1Health > 120))
+            ElseIf ((Tire4Health < 150) And (Tire4Health > 120))
                 Forces(3, "T")
                 Forces(TurnForce - 1, "L")
-            ElseIf ((Tire1Health < 120) And (Tire1Health > 90))
+            ElseIf ((Tire4Health < 120) And (Tire4Health > 90))
                 Forces(4, "T")
                 Forces(TurnForce, "R")
-            ElseIf ((Tire1Health < 90) And (Tire1Health > 60))
+            ElseIf ((Tire4Health < 90) And (Tire4Health > 60))
                 Forces(5, "T")
                 Forces(TurnForce + 1, "R")
-            ElseIf ((Tire1Health < 60) And (Tire1Health > 30))
+            ElseIf ((Tire4Health < 60) And (Tire4Health > 30))
                 Forces(6, "T")
                 Forces(TurnForce + 2, "R")
-            ElseIf ((Tire1Health < 30) And (Tire1Health > 0))
+            ElseIf ((Tire4Health < 30) And (Tire4Health > 0))
                 Forces(7, "T")
                 Forces(TurnForce + 3, "R")
             End If

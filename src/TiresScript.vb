@@ -42,6 +42,7 @@ Public Class TiresScript
             Main.tires_selling_spots()
 
         End If
+        tires_rehealth()
 
     End Sub
 
