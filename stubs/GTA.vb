@@ -96,9 +96,10 @@ Namespace GTA
         Public Event KeyDown As KeyEventHandler
         Public Property Interval As Integer
 
-        ''' <summary>Moves the game clock on; nothing else runs meanwhile.</summary>
+        ''' <summary>Moves the game clock on, past the frame in which a control was just pressed.</summary>
         Public Shared Sub Wait(ms As Integer)
             Game.Time += ms
+            Game.JustPressed.Clear()
             Console.WriteLine("wait: " & ms & " ms")
         End Sub
 
