@@ -11,7 +11,7 @@ Public Module Host
     Public Const EngineStarted As String = "tick" & vbLf & "tap VehicleAccelerate" & vbLf & "tick"
     Public Const Down As String = "tap FrontendDown" & vbLf & "tick"
     Public Const Accept As String = "tap FrontendAccept" & vbLf & "tick 2"
-    Public Const Back As String = "tap FrontendCancel" & vbLf & "tick 2"
+    Public Const Back As String = "tap FrontendCancel" & vbLf & "tick 3"
 
     Private ReadOnly Folder As String = AppDomain.CurrentDomain.BaseDirectory
 
@@ -52,10 +52,9 @@ Public Module Host
         Return found(found.Count - 1).Groups(1).Value
     End Function
 
-    ''' <summary>The last menu drawn, its title and item lines.</summary>
-    Public Function LastMenu(output As String) As String
-        Dim found As MatchCollection = Regex.Matches(output, "(?m)^menu: .*\n(  .*\n)*")
-        Return found(found.Count - 1).Value
+    ''' <summary>The menus drawn on each screen printed, their titles and item lines.</summary>
+    Public Function MenusShown(output As String) As String()
+        Return Regex.Matches(output, "(?m)^menu: .*\n(  .*\n)*").Cast(Of Match)().Select(Function(m) m.Value).ToArray()
     End Function
 
     ''' <summary>What was printed after the last line that starts with the text.</summary>

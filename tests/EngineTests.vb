@@ -1,0 +1,35 @@
+Imports Xunit
+
+Public Class EngineTests
+    <Fact>
+    Public Sub NeutralGearModeAndEngineOffAndRestart()
+        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", EngineStarted, "hold VehicleBrake", "tap VehicleSelectNextWeapon", "tick", "release VehicleBrake",
+                                   "hold VehicleHandbrake", "tap VehicleBrake", "tick", "state", "release VehicleHandbrake", "tap VehicleAccelerate", "tick", "state")
+        Assert.Contains("notify: Neutral gear mod enabled", output)
+        Dim stopped As String = output.Substring(0, output.LastIndexOf("money: "))
+        Assert.Equal("False", Reading(stopped, "EngineRunning"))
+        Assert.Equal("False", Reading(stopped, "IsDriveable"))
+        Assert.Equal("True", Reading(output, "EngineRunning"))
+        Assert.Equal("True", Reading(output, "IsDriveable"))
+    End Sub
+
+    <Fact>
+    Public Sub PowerAndTorqueFallWithEngineHealthBelow900()
+        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "set EngineHealth 450", "tick", "state")
+        Assert.InRange(Single.Parse(Reading(output, "EnginePowerMultiplier"), Globalization.CultureInfo.InvariantCulture), 0.49, 0.5)
+        Assert.Equal(Reading(output, "EnginePowerMultiplier"), Reading(output, "EngineTorqueMultiplier"))
+    End Sub
+
+    ''' <summary>The readout is the only text that is a bare number.</summary>
+    Private Shared Function Temperature(weather As String) As Single
+        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "weather " & weather, "hour 12", "set EngineHealth 950", EngineStarted, "tick 200", "screen")
+        Dim readout As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(output, "(?m)^text: ([0-9.]+) \(Blue\)$")
+        Return Single.Parse(readout.Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
+    End Function
+
+    <Fact>
+    Public Sub EngineWarmsFasterOnASunnyNoonThanAtChristmas()
+        Assert.Equal(3.0F, Temperature("ExtraSunny"))
+        Assert.Equal(0.4F, Temperature("Christmas"))
+    End Sub
+End Class
