@@ -24,7 +24,11 @@ Public Module Host
         Dim game As String = IO.Path.Combine(IO.Path.GetTempPath(), IO.Path.GetRandomFileName())
         FileIO.FileSystem.CopyDirectory(IO.Path.Combine(Folder, "Scripts"), IO.Path.Combine(game, "Scripts"))
         IO.File.WriteAllText(IO.Path.Combine(game, "Scripts", "TiresHealth.ini"), ini)
-        Return RunIn(game, commands)
+        Try
+            Return RunIn(game, commands)
+        Finally
+            IO.Directory.Delete(game, True)
+        End Try
     End Function
 
     Private Function RunIn(game As String, commands As String()) As String

@@ -30,6 +30,13 @@ Public Class TyreTests
         Assert.Single(Text.RegularExpressions.Regex.Matches(output, "force: "))
     End Sub
 
+    ''' <summary>Rolling at 3 the engine adds two pushes; hard tyres add a launch push, stock tyres none.</summary>
+    <Fact>
+    Public Sub HardTyresAddALaunchPushThatStockTyresDoNot()
+        Assert.Contains("force: ApplyForceRelative 0,1,0 0,0,0 MinForce2 x3", Run("vehicle 0x1 Sports 0 0 0", "set Speed 3", "tick", "state"))
+        Assert.Contains("force: ApplyForceRelative 0,1,0 0,0,0 MinForce2 x2", Run("vehicle 0x1 Sedans 0 0 0", "set Speed 3", "tick", "state"))
+    End Sub
+
     ''' <summary>
     ''' A burst tyre is fixed only while the four together are below 760, so all four are worn first:
     ''' braking at 200 bursts them all within 6900 ticks. Dirt tyres cost 4 a tick.
