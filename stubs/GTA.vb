@@ -30,10 +30,6 @@ Namespace GTA
         OffRoad
         Emergency
         Motorcycles
-        Cycles
-        Boats
-        Helicopters
-        Planes
     End Enum
 
     Public Enum VehicleMod
@@ -77,12 +73,12 @@ Namespace GTA
     End Enum
 
     Public Enum BlipSprite
-        Garage = 50
-        RaceFlagWithArrow = 315
+        Garage
+        RaceFlagWithArrow
     End Enum
 
     Public Enum BlipColor
-        Red = 1
+        Red
     End Enum
 
     Public Enum Font
@@ -454,16 +450,12 @@ Namespace GTA
 
     Public Class UIText
         Public Property Caption As String
-        Public Property Position As Point
-        Public Property Scale As Single
         Public Property Color As System.Drawing.Color = System.Drawing.Color.White
         Public Property Font As Font
         Public Property Enabled As Boolean = True
 
         Public Sub New(caption As String, position As Point, scale As Single)
             Me.Caption = caption
-            Me.Position = position
-            Me.Scale = scale
         End Sub
 
         Public Sub New(caption As String, position As Point, scale As Single, color As System.Drawing.Color)
