@@ -4,8 +4,7 @@ Public Class ChassisTests
     <Fact>
     Public Sub BrakingHeatsTheBrakesAndWornBrakesBlockTheControl()
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "set EngineHealth 990", "set Speed 200", "hold VehicleBrake", "tick 50", "screen", "tick 1600", "screen", "state")
-        Dim colours As String() = Text.RegularExpressions.Regex.Matches(output, "Brakes.png at 300,683 color (.*)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray()
-        Assert.Equal({"255,0,137,117", "255,0,0,0"}, colours)
+        Assert.Equal({"255,0,137,117", "255,0,0,0"}, Captures(output, "Brakes.png at 300,683 color (.*)"))
         Assert.Equal("VehicleBrake", Reading(output, "disabled controls"))
     End Sub
 
@@ -18,9 +17,9 @@ Public Class ChassisTests
     End Sub
 
     <Fact>
-    Public Sub RearNeonFollowsTheLightsAndDrainsTheBattery()
+    Public Sub RearNeonFollowsTheLights()
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "neon Back on", "set LightsOn True", "tick", "state", "set LightsOn False", "tick", "state")
-        Assert.Equal("Back Front Left Right", Reading(output.Substring(0, output.LastIndexOf("money: ")), "neon"))
+        Assert.Equal("Back Front Left Right", Reading(Before(output, "money: "), "neon"))
         Assert.Equal("", Reading(output, "neon"))
     End Sub
 

@@ -6,7 +6,7 @@ Public Class EngineTests
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", EngineStarted, "hold VehicleBrake", "tap VehicleSelectNextWeapon", "tick", "release VehicleBrake",
                                    "hold VehicleHandbrake", "tap VehicleBrake", "tick", "state", "release VehicleHandbrake", "tap VehicleAccelerate", "tick", "state")
         Assert.Contains("notify: Neutral gear mod enabled", output)
-        Dim stopped As String = output.Substring(0, output.LastIndexOf("money: "))
+        Dim stopped As String = Before(output, "money: ")
         Assert.Equal("False", Reading(stopped, "EngineRunning"))
         Assert.Equal("False", Reading(stopped, "IsDriveable"))
         Assert.Equal("True", Reading(output, "EngineRunning"))
@@ -23,8 +23,7 @@ Public Class EngineTests
     ''' <summary>The readout is the only text that is a bare number.</summary>
     Private Shared Function Temperature(weather As String) As Single
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "weather " & weather, "hour 12", "set EngineHealth 950", EngineStarted, "tick 200", "screen")
-        Dim readout As Text.RegularExpressions.Match = Text.RegularExpressions.Regex.Match(output, "(?m)^text: ([0-9.]+) \(Blue\)$")
-        Return Single.Parse(readout.Groups(1).Value, Globalization.CultureInfo.InvariantCulture)
+        Return Single.Parse(Captures(output, "(?m)^text: ([0-9.]+) \(Blue\)$").Single(), Globalization.CultureInfo.InvariantCulture)
     End Function
 
     <Fact>

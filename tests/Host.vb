@@ -52,18 +52,27 @@ Public Module Host
 
     ''' <summary>The last value printed as "name: value".</summary>
     Public Function Reading(output As String, name As String) As String
-        Dim found As MatchCollection = Regex.Matches(output, "(?m)^" & name & ": (.*)$")
-        Return found(found.Count - 1).Groups(1).Value
+        Return Captures(output, "(?m)^" & name & ": (.*)$").Last()
     End Function
 
     ''' <summary>The menus drawn on each screen printed, their titles and item lines.</summary>
     Public Function MenusShown(output As String) As String()
-        Return Regex.Matches(output, "(?m)^menu: .*\n(  .*\n)*").Cast(Of Match)().Select(Function(m) m.Value).ToArray()
+        Return Captures(output, "(?m)^(menu: .*\n(  .*\n)*)")
+    End Function
+
+    ''' <summary>The first group of each match, in order.</summary>
+    Public Function Captures(output As String, pattern As String) As String()
+        Return Regex.Matches(output, pattern).Cast(Of Match)().Select(Function(m) m.Groups(1).Value).ToArray()
     End Function
 
     ''' <summary>What was printed after the last line that starts with the text.</summary>
     Public Function After(output As String, text As String) As String
         Return output.Substring(output.LastIndexOf(vbLf & text) + 1)
+    End Function
+
+    ''' <summary>What was printed before the last line that starts with the text.</summary>
+    Public Function Before(output As String, text As String) As String
+        Return output.Substring(0, output.LastIndexOf(vbLf & text) + 1)
     End Function
 
     Public Function Count(output As String, text As String) As Integer

@@ -31,7 +31,6 @@ Public Class RallyTests
     <Fact>
     Public Sub TimerCarriesMillisecondsToSecondsAndSecondsToMinutes()
         Dim output As String = Run(AtSecondStart, "tick", Started, "tick 27", "screen", "tick", "screen", "tick 1770", "screen")
-        Dim times As String() = Text.RegularExpressions.Regex.Matches(output, "text: Time: (.*) \(Aqua\)").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) m.Groups(1).Value).ToArray()
-        Assert.Equal({"m0 s0 ms87", "m0 s1 ms0", "m1 s0 ms0"}, times)
+        Assert.Equal({"m0 s0 ms87", "m0 s1 ms0", "m1 s0 ms0"}, Captures(output, "text: Time: (.*) \(Aqua\)"))
     End Sub
 End Class

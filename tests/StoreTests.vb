@@ -29,7 +29,7 @@ Public Class StoreTests
         Assert.Contains("Stock engine block" & vbLf & "    Turbo/compressor installed" & vbLf & "    Antifreeze level (%) - 100", shown(0))
         Assert.StartsWith("menu: GlobalVMod - ECU" & vbLf & "  > Engine temperature (deg C) - ", shown(1))
         Assert.Contains("Engine power (% from stock) - 110", shown(1))
-        Assert.Equal("True", Reading(output.Substring(0, output.LastIndexOf("money: ")), "HandbrakeOn"))
+        Assert.Equal("True", Reading(Before(output, "money: "), "HandbrakeOn"))
         Assert.Equal("False", Reading(output, "HandbrakeOn"))
     End Sub
 
