@@ -234,18 +234,18 @@ Public Class TiresScript
                     Main.Tire4Health -= TiresSpending.ForwardSpendingVal
                 End If
 
-                ' And binds tighter than Or, so this reads (Speed > 6 And Tire2Health > 1) Or
-                ' Tire4Health > 1, and both tires take side wear whenever Tire4Health is above 1.
-                ' Neither And nor Or short-circuits.
+                ' And binds tighter than Or, so this block runs while (Speed > 6 And Tire2Health > 1)
+                ' Or Tire4Health > 1. Within it, like forward wear, each tire takes side wear only
+                ' while its own health is above 1, so a burst tire pinned at 1 stays there.
                 If Main.CurVeh.Speed > 6 And Main.Tire2Health > 1 Or Main.Tire4Health > 1 Then
-                    Main.Tire2Health -= TiresSpending.Tire2LSpendingVal / 5
-                    Main.Tire4Health -= TiresSpending.Tire4LSpendingVal / 5
+                    If Main.Tire2Health > 1 Then Main.Tire2Health -= TiresSpending.Tire2LSpendingVal / 5
+                    If Main.Tire4Health > 1 Then Main.Tire4Health -= TiresSpending.Tire4LSpendingVal / 5
 
                 End If
                 ' Same grouping as above: (Speed > 6 And Tire1Health > 1) Or Tire3Health > 1.
                 If Main.CurVeh.Speed > 6 And Main.Tire1Health > 1 Or Main.Tire3Health > 1 Then
-                    Main.Tire1Health -= TiresSpending.Tire1RSpendingVal / 5
-                    Main.Tire3Health -= TiresSpending.Tire3RSpendingVal / 5
+                    If Main.Tire1Health > 1 Then Main.Tire1Health -= TiresSpending.Tire1RSpendingVal / 5
+                    If Main.Tire3Health > 1 Then Main.Tire3Health -= TiresSpending.Tire3RSpendingVal / 5
 
                 End If
 

@@ -9,9 +9,10 @@ Public Class TyreTests
         Assert.Contains("Dirt.png", Run("vehicle 0x1 OffRoad 0 0 0", "tick", "screen"))
     End Sub
 
+    ''' <summary>The handbrake stays held for 30 ticks past the burst: a burst tyre takes no more side wear.</summary>
     <Fact>
     Public Sub HandbrakeWearsTheRearTyresUntilTheyBurstWithHazardLights()
-        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", RearTyresWorn, "tick 100", "screen", "tick 515", "release VehicleHandbrake", "tick", "screen", "state")
+        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", RearTyresWorn, "tick 100", "screen", "tick 545", "release VehicleHandbrake", "tick", "screen", "state")
         Assert.Contains("BrakeWarning.png at 306,600 color 200,255,191,0", output)
         Assert.Equal("4 5", Reading(output, "burst tires"))
         Assert.Equal("True", Reading(output, "LeftIndicatorLightOn"))
@@ -19,7 +20,7 @@ Public Class TyreTests
         Dim burst As String = After(output, "texture: ./Scripts/TiresHealth/Engine.png")
         Assert.Contains("Hazard.png", burst)
         Assert.Contains("Tire.png at 300,620 color 255,254,1,0", burst)
-        Assert.Contains("Tire.png at 300,580 color 255,4,251,0", burst)
+        Assert.Contains("Tire.png at 300,580 color 255,5,250,0", burst)
     End Sub
 
     <Fact>
