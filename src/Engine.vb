@@ -276,9 +276,9 @@ Public Class Engine
             EngTemp -= ((EngTemp / 1666) * AntiFreeze)
             UI.DrawTexture("./Scripts/TiresHealth/Airvent.png", 1, 1, 200, New Point(330, 683), New Size(25, 25), 0.0, Drawing.Color.FromArgb(255, 0, 255, 0))
         End If
-        ' A damaged body or missing front bumper drains AntiFreeze by RPM/1000 per call. Since the
-        ' check happens before the subtraction, it can end slightly below zero.
-        If (Main.CurVeh.BodyHealth < 600.0 Or Main.CurVeh.IsFrontBumperBrokenOff) And AntiFreeze > 0.0 Then
+        ' A damaged body or missing front bumper drains AntiFreeze by RPM/1000 per call, only while
+        ' more than that is left, so it never reaches zero.
+        If (Main.CurVeh.BodyHealth < 600.0 Or Main.CurVeh.IsFrontBumperBrokenOff) And AntiFreeze > Main.CurVeh.CurrentRPM / 1000 Then
             AntiFreeze -= Main.CurVeh.CurrentRPM / 1000
         End If
         If Main.CurVeh.EngineRunning Then

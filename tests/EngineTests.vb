@@ -20,6 +20,16 @@ Public Class EngineTests
         Assert.Equal(Reading(output, "EnginePowerMultiplier"), Reading(output, "EngineTorqueMultiplier"))
     End Sub
 
+    ''' <summary>Held at full revs with a damaged body, the antifreeze runs low and the engine overheats and dies.</summary>
+    <Fact>
+    Public Sub LowAntifreezeOverheatsAndKillsTheEngine()
+        Dim output As String = Run("vehicle 0x5 Sedans 100 100 10", "set EngineHealth 990", "set BodyHealth 500", "tick", "tap VehicleAccelerate", "set CurrentRPM 1", "tick 1100", "screen", "state")
+        Assert.InRange(Single.Parse(Captures(output, "(?m)^text: ([0-9.-]+) \(Red\)$").Single(), Globalization.CultureInfo.InvariantCulture), 170, 180)
+        Assert.Contains("Overheat.png", output)
+        Assert.True(Single.Parse(Reading(output, "EngineHealth"), Globalization.CultureInfo.InvariantCulture) <= 0)
+        Assert.Equal("False", Reading(output, "EngineRunning"))
+    End Sub
+
     ''' <summary>The readout is the only text that is a bare number.</summary>
     Private Shared Function Temperature(weather As String) As Single
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "weather " & weather, "hour 12", "set EngineHealth 950", EngineStarted, "tick 200", "screen")
