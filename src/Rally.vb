@@ -35,6 +35,7 @@ Public Class Rally
             Race1Toggle = False
             Race2Toggle = False
             Race3Toggle = False
+            Reset()
 
         End If
 

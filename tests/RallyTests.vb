@@ -23,9 +23,11 @@ Public Class RallyTests
 
     <Fact>
     Public Sub DownKeyCancelsTheRace()
-        Dim output As String = Run(AtSecondStart, "tick", Started, "key Down", "tick", "map", "set Position -709.4,4400.99,22.43", "tick")
+        Dim output As String = Run(AtSecondStart, "tick", Started, "key Down", "tick", "map", "set Position -709.4,4400.99,22.43", "tick",
+                                   "set Position -216.77,4224.81,44.26", "exit", "tick", "enter", "tick", Started, "screen")
         Assert.DoesNotContain("blip ", output)
         Assert.DoesNotContain("Sector", output)
+        Assert.Equal("m0 s0 ms3", Captures(output, "text: Time: (.*) \(Aqua\)").First())
     End Sub
 
     <Fact>
