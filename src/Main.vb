@@ -136,8 +136,8 @@ Public Class Main
     End Sub
 
     ''' <summary>
-    ''' Each spot is a centre plus its own radius, from 4 to 12, and counts only while the player is
-    ''' in a vehicle. Every match calls Menus.MainStore.
+    ''' Each spot is a centre plus its own radius, from 4 to 12, or 50 for the last two, and counts
+    ''' only while the player is in a vehicle. Every match calls Menus.MainStore.
     ''' </summary>
     Public Shared Sub tires_selling_spots()
         RehealthSpot = False
@@ -223,13 +223,13 @@ Public Class Main
             Menus.MainStore()
         End If
 
-        Select Case Game.Player.Character.Position.Around(50)
-            Case New Vector3(2465.4, 4103.19, 37.71)
+        Select Case True
+            Case Game.Player.Character.Position.DistanceTo(New Vector3(2465.4, 4103.19, 37.71)) < 50
                 RehealthSpot = True
                 RehealthToggle = True
                 StoreToggle = True
                 Menus.MainStore()
-            Case New Vector3(1145, -776, 56.88)   'donut store
+            Case Game.Player.Character.Position.DistanceTo(New Vector3(1145, -776, 56.88)) < 50   'donut store
                 RehealthSpot = True
                 RehealthToggle = True
                 StoreToggle = True

@@ -29,20 +29,6 @@ Namespace GTA.Math
             Return CSng(If(degrees < 0, degrees + 360, degrees))
         End Function
 
-        ''' <summary>A random point on the circle of this radius around the position.</summary>
-        Public Function Around(distance As Single) As Vector3
-            Dim angle As Double = Rnd() * 2 * System.Math.PI
-            Return New Vector3(CSng(X + System.Math.Cos(angle) * distance), CSng(Y + System.Math.Sin(angle) * distance), Z)
-        End Function
-
-        Public Shared Operator =(left As Vector3, right As Vector3) As Boolean
-            Return left.X = right.X AndAlso left.Y = right.Y AndAlso left.Z = right.Z
-        End Operator
-
-        Public Shared Operator <>(left As Vector3, right As Vector3) As Boolean
-            Return Not left = right
-        End Operator
-
         Public Overrides Function ToString() As String
             Return X & "," & Y & "," & Z
         End Function

@@ -13,6 +13,13 @@ Public Class StoreTests
     End Sub
 
     <Fact>
+    Public Sub DonutStoreOpensWithin50()
+        Dim output As String = Run("vehicle 0x5 Sedans 1145 -736 56.88", "tick 3", "screen", "set Position 1145,-716,56.88", "tick", "screen")
+        Assert.Single(MenusShown(output))
+        Assert.Empty(MenusShown(After(output, "texture: ./Scripts/TiresHealth/Engine.png")))
+    End Sub
+
+    <Fact>
     Public Sub PurchaseGoesThroughWithTheMoneyAndIsRefusedWithout()
         Dim output As String = Run(AtStore, "money 1000", "tick", Accept, Down, Accept, Down, Accept, "state")
         Assert.Contains("notify: Stock tires installed!", output)
