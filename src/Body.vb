@@ -13,13 +13,13 @@ Public Class Body
     Inherits Script
     Public Shared NeonToggle As Boolean = False
     ''' <summary>
-    ''' While accelerating over 0.4 above speed 3, pitch rises by 200 / sqrt(speed); otherwise it
-    ''' falls by the same amount. Example: speed 16 gives ±50.
+    ''' While accelerating over 0.4 above speed 3, pitch rises by 200 / sqrt(speed); otherwise, while
+    ''' moving, it falls by the same amount. Example: speed 16 gives ±50.
     ''' </summary>
     Public Shared Sub NeonAndFlhtRear()
         If Main.CurVeh.Acceleration > 0.4 And TiresSpending.VehSpeed > 3 Then
             GameplayCamera.RelativePitch = CSng(GameplayCamera.RelativePitch + 200 / System.Math.Sqrt(TiresSpending.VehSpeed))
-        Else
+        ElseIf TiresSpending.VehSpeed > 0 Then
             GameplayCamera.RelativePitch = CSng(GameplayCamera.RelativePitch - 200 / System.Math.Sqrt(TiresSpending.VehSpeed))
         End If
         Main.CurVeh.GetMod(VehicleMod.Armor)

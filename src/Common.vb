@@ -105,9 +105,10 @@ Public Class TiresSpending
     Public Shared ReadOnly Property Tire1RSpendingVal As Single
         Get
             VehSpeed = Math.Pow(Main.CurVeh.Speed / 10, 2) * 0.05
-            ' Slip angle is the heading gap between where the car points and where it moves. It is
-            ' not wrapped, so only gaps from -0.6 to -90 count here as a right-side slide.
-            AngleY = GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading()
+            ' Slip angle is the heading gap between where the car points and where it moves,
+            ' wrapped to -180..180 so headings either side of north give a small gap. Gaps from
+            ' -0.6 to -90 count here as a right-side slide.
+            AngleY = (GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading() + 540) Mod 360 - 180
             Dim spend As Single
 
             If AngleY < -0.6 And AngleY > -90 And Main.CurVeh.Speed > 5 Then
@@ -124,7 +125,7 @@ Public Class TiresSpending
     Public Shared ReadOnly Property Tire2LSpendingVal As Single
         Get
             VehSpeed = Math.Pow(Main.CurVeh.Speed / 10, 2) * 0.05
-            AngleY = GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading()
+            AngleY = (GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading() + 540) Mod 360 - 180
             Dim spend As Single
 
             If AngleY > 0.6 And AngleY < 90 And Main.CurVeh.Speed > 5 Then
@@ -146,7 +147,7 @@ Public Class TiresSpending
     Public Shared ReadOnly Property Tire3RSpendingVal As Single
         Get
             VehSpeed = Math.Pow(Main.CurVeh.Speed / 10, 2) * 0.05
-            AngleY = GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading()
+            AngleY = (GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading() + 540) Mod 360 - 180
             Dim spend As Single
 
             If AngleY < -0.1 And AngleY > -90 And Main.CurVeh.Speed > 5 Then
@@ -180,7 +181,7 @@ Public Class TiresSpending
     Public Shared ReadOnly Property Tire4LSpendingVal As Single
         Get
             VehSpeed = Math.Pow(Main.CurVeh.Speed / 10, 2) * 0.05
-            AngleY = GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading()
+            AngleY = (GTA.Game.Player.Character.LastVehicle.ForwardVector.ToHeading() - GTA.Game.Player.Character.LastVehicle.Velocity.ToHeading() + 540) Mod 360 - 180
             Dim spend As Single
 
             If AngleY > 0.1 And AngleY < 90 And Main.CurVeh.Speed > 5 Then
@@ -226,7 +227,7 @@ Public Class INIUsing
             LineString = CONFIG_FILE.ReadLine
 
             ' Drops the first and last character, turning [General] into General for the compare.
-            If LineString <> "" Then LineString = Mid(LineString, 2, Len(LineString) - 2)
+            If Len(LineString) > 1 Then LineString = Mid(LineString, 2, Len(LineString) - 2)
         Loop Until LineString = InputGrp Or CONFIG_FILE.EndOfStream
 
         ' Found is decided by EndOfStream, so a group only counts when at least one line follows
@@ -239,15 +240,15 @@ Public Class INIUsing
             FromINI = Nothing
 
         Else
-            ' The search does not stop at the next group header, so the first matching line
-            ' anywhere after the group wins.
+            ' The search stops at the next group header or the end of the file, and then the
+            ' parameter is not in the group and the value is Nothing.
             Do
                 LineString = CONFIG_FILE.ReadLine()
-            Loop Until InputPar = Left(LineString, Len(InputPar))
+            Loop Until InputPar = Left(LineString, Len(InputPar)) Or Left(LineString, 1) = "[" Or CONFIG_FILE.EndOfStream
 
             ' The value is everything after the name and one separator, so RehealthToggle=True
             ' gives True.
-            ToOutput = Mid(LineString, Len(InputPar) + 2)
+            ToOutput = If(InputPar = Left(LineString, Len(InputPar)), Mid(LineString, Len(InputPar) + 2), Nothing)
 
             CONFIG_FILE.Close()
 
@@ -268,16 +269,21 @@ Public Class INIUsing
         If INIString.Contains(InputGrp) Then 'Join Group
             a = INIString.IndexOf(InputPar, INIString.IndexOf(InputGrp) + InputGrp.Length + 1)
 
-            ' Three characters past the name is the next line's backtick only when the value is
-            ' empty (= then CR LF), so the value is inserted right after =.
-            If INIString.Substring(a + InputPar.Length + 3, 1) = "`" Then
+            ' A parameter not yet in the file goes on the line after the group header.
+            If a = -1 Then
+                INIString = INIString.Insert(INIString.IndexOf(InputGrp) + InputGrp.Length + 3, "`" & InputPar & "=" & ParVal & vbCrLf)
+                GTA.UI.Notify("Parameter " + InputPar + " set to " + ParVal)
+                ' Three characters past the name is the next line's backtick only when the value is
+                ' empty (= then CR LF), so the value is inserted right after =.
+            ElseIf INIString.Substring(a + InputPar.Length + 3, 1) = "`" Then
                 INIString = INIString.Insert(a + InputPar.Length + 1, ParVal)
 
                 GTA.UI.Notify("Inserted")
             Else
-                b = INIString.Substring(a + InputPar.Length + 1, INIString.IndexOf("`", a) - a + InputPar.Length + 1)
+                ' The old value runs from after = to the end of its line, and only it is replaced.
+                b = INIString.Substring(a + InputPar.Length + 1, INIString.IndexOf(vbCrLf, a) - a - InputPar.Length - 1)
 
-                INIString = INIString & Replace(INIString, b, ParVal, a + InputPar.Length + 1)
+                INIString = Left(INIString, a + InputPar.Length) & Replace(INIString, b, ParVal, a + InputPar.Length + 1, 1)
 
                 GTA.UI.Notify("Replaced " + b + " to " + ParVal)
             End If

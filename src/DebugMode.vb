@@ -19,17 +19,17 @@ Public Class DebugMode
         Dim EngTorqValue As String = "Engine torque mult: " & System.Math.Round(Engine.EngTorque, 2).ToString
         Dim TextETV As New UIText(EngTorqValue, New Point(280, 520), 0.3F, Color.Chocolate) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextETV.Draw()
-        ' Tire1 is labelled FR, Tire2 FL, Tire3 RR and Tire4 RL.
-        Dim Dfr As String = "FR health = " & System.Math.Round(Main.Tire1Health, 1)
+        ' Tire1 is labelled FL, Tire2 FR, Tire3 RL and Tire4 RR, as in the spending readouts.
+        Dim Dfr As String = "FL health = " & System.Math.Round(Main.Tire1Health, 1)
         Dim TextDFR As New UIText(Dfr, New Point(170, 50), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDFR.Draw()
-        Dim Dfl As String = "FL health = " & System.Math.Round(Main.Tire2Health, 1)
+        Dim Dfl As String = "FR health = " & System.Math.Round(Main.Tire2Health, 1)
         Dim TextDFL As New UIText(Dfl, New Point(170, 75), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDFL.Draw()
-        Dim Drr As String = "RR health = " & System.Math.Round(Main.Tire3Health, 1)
+        Dim Drr As String = "RL health = " & System.Math.Round(Main.Tire3Health, 1)
         Dim TextDRR As New UIText(Drr, New Point(170, 100), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDRR.Draw()
-        Dim Drl As String = "RL health = " & System.Math.Round(Main.Tire4Health, 1)
+        Dim Drl As String = "RR health = " & System.Math.Round(Main.Tire4Health, 1)
         Dim TextDRL As New UIText(Drl, New Point(170, 125), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDRL.Draw()
         ' Each spending readout adds ForwardSpendingVal to the tire value, the same sum MainUI
@@ -58,7 +58,7 @@ Public Class DebugMode
         TextBrakeTemp.Draw()
         ' The angle is recomputed here instead of reading Suspension.AngleY, so it stays current
         ' even on ticks when ESP is not called.
-        Dim AngleYtoDisp As String = "Angle Y = " & System.Math.Round(Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading)
+        Dim AngleYtoDisp As String = "Angle Y = " & System.Math.Round((Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading + 540) Mod 360 - 180)
         Dim TextAngleY As New UIText(AngleYtoDisp, New Point(10, 225), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextAngleY.Draw()
     End Sub

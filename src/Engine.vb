@@ -135,8 +135,8 @@ Public Class Engine
             End If
 
         End If
-        ' Once the turbo is switched back on below, this check runs again next call. An EngH above
-        ' 30 then clears BrokenTurbo, while 30 or less switches the turbo off again.
+        ' At 30 or less the turbo breaks and is switched off. It is switched back on below only
+        ' once the engine is fully repaired, and an EngH above 30 then clears BrokenTurbo.
         If Main.CurVeh.IsToggleModOn(VehicleToggleMod.Turbo) And Game.Player.Character.IsInVehicle Then
             If EngH > 30 Then
                 UI.DrawTexture("./Scripts/TiresHealth/Turbo.png", 8, 1, 200, New Point(360, 683), New Size(27, 27), 0.0, Drawing.Color.FromArgb(255, 0, 255, 0))
@@ -148,7 +148,7 @@ Public Class Engine
         End If
         If BrokenTurbo And Game.Player.Character.IsInVehicle Then
             UI.DrawTexture("./Scripts/TiresHealth/Turbo.png", 8, 1, 200, New Point(360, 683), New Size(30, 27), 0.0, Drawing.Color.FromArgb(255, 255, 0, 0))
-            If Main.CurVeh.EngineHealth < 999.5 Then
+            If Main.CurVeh.EngineHealth > 999.5 Then
                 Main.CurVeh.ToggleMod(VehicleToggleMod.Turbo, True)
             End If
         End If
@@ -184,7 +184,8 @@ Public Class Engine
         Else
             OnboardV = Log10(BatteryA) * 10 * batdamper
         End If
-        If Alternator = Nothing And Main.CurVeh.EngineRunning Then
+        ' A failed alternator drains the battery only while more than the drain is left.
+        If Alternator = Nothing And Main.CurVeh.EngineRunning And BatteryA > Main.CurVeh.CurrentRPM / 100 Then
             BatteryA -= Main.CurVeh.CurrentRPM / 100
         End If
         ' Example: tier 0 with BatteryA 50 gives Log10(50)*10*0.741 ≈ 12.59 V. BatteryA must stay
@@ -376,18 +377,18 @@ Public Class Engine
                         StockTemp = -CInt(Floor(20) * Rnd() + 11)
                     End If
                 Case Weather.Snowing
-                    If Game.GameTime > 11 Then
+                    If World.CurrentDayTime > TimeSpan.FromHours(11) Then
                         EngTemp += 0.001
                         StockTemp = -CInt(Floor(5) * Rnd() + 16)
-                    ElseIf Game.GameTime < 11 Then
+                    ElseIf World.CurrentDayTime < TimeSpan.FromHours(11) Then
                         EngTemp += 0.001
                         StockTemp = -CInt(Floor(20) * Rnd() + 11)
                     End If
                 Case Weather.Snowlight
-                    If Game.GameTime > 11 Then
+                    If World.CurrentDayTime > TimeSpan.FromHours(11) Then
                         EngTemp += 0.001
                         StockTemp = -CInt(Floor(5) * Rnd() + 16)
-                    ElseIf Game.GameTime < 11 Then
+                    ElseIf World.CurrentDayTime < TimeSpan.FromHours(11) Then
                         EngTemp += 0.001
                         StockTemp = -CInt(Floor(20) * Rnd() + 11)
                     End If

@@ -47,7 +47,8 @@ Public Class MainUI
         If Game.Player.Character.IsInVehicle Then
             ' Declared As Object, so the comparisons below are late-bound. This file does not set
             ' Option Strict.
-            Dim DriftAngle As Object = Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading
+            ' Wrapped to -180..180, so headings either side of north give a small angle.
+            Dim DriftAngle As Object = (Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
             If DriftAngle < 0 Then DriftAngle = -DriftAngle
             ' Below speed 2 the travel heading is unreliable, so the angle is zeroed. The icon
             ' still needs more than 8 degrees above speed 8.

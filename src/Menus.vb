@@ -230,14 +230,18 @@ Public Class Menus
                 Script.Wait(100)
                 ' A repair sets each tire to 200; a new set in the branches below sets 255.
                 If TiresM.CurrentSelection = 0 Then
-                    Main.Tire1Health = 200
-                    Main.Tire2Health = 200
-                    Main.Tire3Health = 200
-                    Main.Tire4Health = 200
-                    Game.Player.Money -= 100
+                    If Game.Player.Money < 100 Then
+                        UI.Notify("You have not enough money!")
+                    Else
+                        Main.Tire1Health = 200
+                        Main.Tire2Health = 200
+                        Main.Tire3Health = 200
+                        Main.Tire4Health = 200
+                        Game.Player.Money -= 100
+                    End If
                 ElseIf TiresM.CurrentSelection = 1 Then
-                    ' Here money equal to the price is enough. The other shop menus require money
-                    ' strictly above the price.
+                    ' In the tires menu money equal to the price is enough. The other shop menus
+                    ' require money strictly above the price.
                     If Game.Player.Money < 500 Then
                         UI.Notify("You have not enough money!")
                     Else
@@ -463,17 +467,20 @@ Public Class Menus
                 ElseIf EngineM.CurrentSelection = 1 Then
                     ' Only the broken flag is checked, so a car without a turbo and a car with a
                     ' working turbo get the same message.
-                    If Engine.BrokenTurbo = True Then
+                    If Engine.BrokenTurbo = True And Game.Player.Money > 3000 Then
                         Main.CurVeh.ToggleMod(VehicleToggleMod.Turbo, True)
                         Game.Player.Money -= 3000
+                    ElseIf Engine.BrokenTurbo = True Then
+                        UI.Notify("You have not enough money")
                     Else
                         UI.Notify("Your turbo is OK or not installed")
                     End If
                 ElseIf EngineM.CurrentSelection = 2 Then
+                    ' The charge is the health the repair gives back, taken before it is restored.
                     If Game.Player.Character.LastVehicle.EngineHealth < 1000 Then
+                        Game.Player.Money = CInt(Game.Player.Money - (Main.CurVeh.MaxHealth - Main.CurVeh.EngineHealth))
                         Main.CurVeh.EngineHealth = 1000
                         UI.Notify("Engine is fixed!")
-                        Game.Player.Money = CInt(Game.Player.Money - (Main.CurVeh.EngineHealth - Main.CurVeh.MaxHealth))
                     End If
                 ElseIf EngineM.CurrentSelection = 3 Then
                     CurrentMenu = 9
@@ -558,9 +565,9 @@ Public Class Menus
             If BodyM.HasControlJustBeenPressed(UIMenu.MenuControls.Back) Then
                 CurrentMenu = 0
             ElseIf BodyM.HasControlJustBeenPressed(UIMenu.MenuControls.Down) Then
-                BodyM.CurrentSelection = MainM.CurrentSelection + 1
+                BodyM.CurrentSelection = BodyM.CurrentSelection + 1
             ElseIf BodyM.HasControlJustBeenPressed(UIMenu.MenuControls.Up) Then
-                BodyM.CurrentSelection = MainM.CurrentSelection - 1
+                BodyM.CurrentSelection = BodyM.CurrentSelection - 1
             ElseIf BodyM.HasControlJustBeenPressed(UIMenu.MenuControls.Select) Then
                 Script.Wait(100)
                 UI.Notify("No menu yet...")
@@ -646,9 +653,9 @@ Public Class Menus
                 ECU.Visible = False
                 Main.CurVeh.HandbrakeOn = False
             ElseIf EInfoM.HasControlJustBeenPressed(UIMenu.MenuControls.Down) Then
-                EInfoM.CurrentSelection = EInfoM.CurrentSelection + 1
+                ECU.CurrentSelection = ECU.CurrentSelection + 1
             ElseIf EInfoM.HasControlJustBeenPressed(UIMenu.MenuControls.Up) Then
-                EInfoM.CurrentSelection = EInfoM.CurrentSelection - 1
+                ECU.CurrentSelection = ECU.CurrentSelection - 1
             ElseIf EInfoM.HasControlJustBeenPressed(UIMenu.MenuControls.Select) Then
                 Script.Wait(100)
 

@@ -152,6 +152,7 @@ Public Class Rally
                     UI.Notify("START!")
 
                     Call RaceOne()
+                    Exit Sub
 
                 End If
 
@@ -172,6 +173,7 @@ Public Class Rally
                     Race2Toggle = True
                     UI.Notify("START!")
                     Call RaceTwo()
+                    Exit Sub
 
                 End If
 
@@ -187,13 +189,14 @@ Public Class Rally
                     Race3Toggle = True
                     UI.Notify("START!")
                     Call RaceThree()
+                    Exit Sub
 
                 End If
 
             End If
 
             ' This runs the active stage on every later tick, which is what advances the timer and
-            ' tests the checkpoints.
+            ' tests the checkpoints. The start tick has run it already and left above.
             If Race1Toggle = True Then
 
                 Call RaceOne()

@@ -16,7 +16,8 @@ Imports GTA.Math.Vector3
 Public Class Suspension
     Inherits Script
     ''' <summary>
-    ''' Facing heading minus travel heading, in degrees. It is recomputed on every ESP call.
+    ''' Facing heading minus travel heading, in degrees, wrapped to -180..180. It is recomputed on
+    ''' every ESP call.
     ''' </summary>
     Public Shared AngleY As Single
     ''' <summary>
@@ -30,7 +31,7 @@ Public Class Suspension
     ''' moves by sqrt(|AngleY| / speed²). Example: AngleY 16 at speed 20 gives sqrt(16/400) = 0.2.
     ''' </summary>
     Public Shared Sub ESP()
-        AngleY = Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading
+        AngleY = (Main.CurVeh.ForwardVector.ToHeading - Main.CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
         If AngleY > 8 And Main.CurVeh.Speed > 6 Then
             Main.CurVeh.SteeringScale = CSng(Main.CurVeh.SteeringScale - System.Math.Sqrt(AngleY / System.Math.Pow(Main.CurVeh.Speed, 2)))
         ElseIf AngleY < -8 And Main.CurVeh.Speed > 6 Then
@@ -90,19 +91,20 @@ Public Class Suspension
         ' Wear per tick while braking. Example: brake 254 at speed 40 loses 0.085 + 0.1 = 0.185.
         If Main.CurVeh.Speed > 4 And Game.IsControlPressed(5, GTA.Control.VehicleBrake) Then
             BrakeHealth = CSng(BrakeHealth - Game.GetControlValue(5, GTA.Control.VehicleBrake) / 3000 - Main.CurVeh.Speed / 400)
-            If BrakeTemp <= 45 Or BrakeTemp >= 30 Then TiresBehavior.DecForceMod(1)
-            If BrakeHealth < 700 Or BrakeTemp > 50 Then
-                TiresBehavior.AccForceMod(1)
-            ElseIf BrakeHealth < 500 Or BrakeTemp > 60 Then
-                TiresBehavior.AccForceMod(2)
-            ElseIf BrakeHealth < 400 Or BrakeTemp > 70 Then
+            If BrakeTemp <= 45 And BrakeTemp >= 30 Then TiresBehavior.DecForceMod(1)
+            ' Worn or hot brakes push forward, the worst state first so that it gets the most.
+            If BrakeHealth < 200 Or BrakeTemp > 90 Then
                 TiresBehavior.AccForceMod(3)
+                TiresBehavior.AccForceMod(2)
             ElseIf BrakeHealth < 300 Or BrakeTemp > 80 Then
                 TiresBehavior.AccForceMod(3)
                 TiresBehavior.AccForceMod(1)
-            ElseIf BrakeHealth < 200 Or BrakeTemp > 90 Then
+            ElseIf BrakeHealth < 400 Or BrakeTemp > 70 Then
                 TiresBehavior.AccForceMod(3)
+            ElseIf BrakeHealth < 500 Or BrakeTemp > 60 Then
                 TiresBehavior.AccForceMod(2)
+            ElseIf BrakeHealth < 700 Or BrakeTemp > 50 Then
+                TiresBehavior.AccForceMod(1)
             End If
         End If
         ' FromArgb takes red, green, blue, so 6 is red, 5 green and 4 blue. At temperature 5, blue

@@ -202,10 +202,10 @@ Public Class TiresBehavior
     ''' </summary>
     Public Shared Sub MainBeh()
         If CurVeh.IsOnAllWheels
-            ' Heading difference in degrees between where the car points and where it moves. It is
-            ' not wrapped into -180..180, so it can range from -360 to 360. Each tire method
-            ' recomputes it, so they can also be called without this line.
-            AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
+            ' Heading difference in degrees between where the car points and where it moves,
+            ' wrapped into -180..180. Each tire method recomputes it, so they can also be called
+            ' without this line.
+            AngleY = (CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
             ' The number passed to the tire methods is their TurnForce. It is 0 for stock, dirt,
             ' muscle and drift, 1 for hard, 2 for medium and 3 for soft. Together with the health
             ' band it decides how many side pushes each tire method adds.
@@ -338,7 +338,7 @@ Public Class TiresBehavior
     ''' the top pushes grow from 1 to 7, and the side force shrinks and then flips from R to L.
     ''' </summary>
     Public Shared Sub Tire1RBeh(Optional TurnForce As Integer = 0)
-        AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
+        AngleY = (CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
         ' Acts only above 1 m/s and only when steering passes the -0.1 dead zone or the slip angle
         ' passes -5 degrees. This keeps a parked or straight-running car from being pushed.
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale < -0.1 Or AngleY < -5) Then
@@ -346,27 +346,27 @@ Public Class TiresBehavior
             ' any value of 210 or more, and any value of 0 or less all match no branch and apply
             ' nothing.
             If (Tire1Health < 210 And Tire1Health > 180) Then
-                Forces(1, "T")
+                Forces(1, "T", "F")
                 Forces(TurnForce + 1, "R")
             ElseIf ((Tire1Health < 180) And (Tire1Health > 150))
-                Forces(2, "T")
+                Forces(2, "T", "F")
                 Forces(TurnForce + 1, "R")
             ElseIf ((Tire1Health < 150) And (Tire1Health > 120))
-                Forces(3, "T")
+                Forces(3, "T", "F")
                 Forces(TurnForce, "R")
             ElseIf ((Tire1Health < 120) And (Tire1Health > 90))
-                Forces(4, "T")
+                Forces(4, "T", "F")
                 ' With TurnForce 0 this is Forces(-1, "R") and pushes nothing. With TurnForce 2
                 ' (medium) it is one push.
                 Forces(TurnForce - 1, "R")
             ElseIf ((Tire1Health < 90) And (Tire1Health > 60))
-                Forces(5, "T")
+                Forces(5, "T", "F")
                 Forces(TurnForce - 1, "L")
             ElseIf ((Tire1Health < 60) And (Tire1Health > 30))
-                Forces(6, "T")
+                Forces(6, "T", "F")
                 Forces(TurnForce, "L")
             ElseIf ((Tire1Health < 30) And (Tire1Health > 0))
-                Forces(7, "T")
+                Forces(7, "T", "F")
                 Forces(TurnForce + 1, "L")
             End If
         End If
@@ -378,28 +378,28 @@ Public Class TiresBehavior
     ''' pushes L first, then R as health drops.
     ''' </summary>
     Public Shared Sub Tire2LBeh(Optional TurnForce As Integer = 0)
-        AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
+        AngleY = (CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale > 0.1 Or AngleY > 5) Then
             If (Tire2Health < 210 And Tire2Health > 180) Then
-                Forces(1, "T")
+                Forces(1, "T", "F")
                 Forces(TurnForce + 1, "L")
             ElseIf ((Tire2Health < 180) And (Tire2Health > 150))
-                Forces(2, "T")
+                Forces(2, "T", "F")
                 Forces(TurnForce + 1, "L")
             ElseIf ((Tire2Health < 150) And (Tire2Health > 120))
-                Forces(3, "T")
+                Forces(3, "T", "F")
                 Forces(TurnForce, "L")
             ElseIf ((Tire2Health < 120) And (Tire2Health > 90))
-                Forces(4, "T")
+                Forces(4, "T", "F")
                 Forces(TurnForce - 1, "L")
             ElseIf ((Tire2Health < 90) And (Tire2Health > 60))
-                Forces(5, "T")
+                Forces(5, "T", "F")
                 Forces(TurnForce - 1, "R")
             ElseIf ((Tire2Health < 60) And (Tire2Health > 30))
-                Forces(6, "T")
+                Forces(6, "T", "F")
                 Forces(TurnForce, "R")
             ElseIf ((Tire2Health < 30) And (Tire2Health > 0))
-                Forces(7, "T")
+                Forces(7, "T", "F")
                 Forces(TurnForce + 1, "R")
             End If
         End If
@@ -411,30 +411,30 @@ Public Class TiresBehavior
     ''' 30 health: Forces(6, "L") is requested, which exceeds the L range and pushes nothing.
     ''' </summary>
     Public Shared Sub Tire3RBeh(Optional TurnForce As Integer = 0)
-        AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
+        AngleY = (CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale < -0.1 Or AngleY < -5) Then
             If (Tire3Health < 210 And Tire3Health > 180) Then
-                Forces(1, "T")
+                Forces(1, "T", "B")
                 Forces(TurnForce + 1, "R")
             ElseIf ((Tire3Health < 180) And (Tire3Health > 150))
-                Forces(2, "T")
+                Forces(2, "T", "B")
                 Forces(TurnForce, "R")
             ElseIf ((Tire3Health < 150) And (Tire3Health > 120))
-                Forces(3, "T")
+                Forces(3, "T", "B")
                 ' With TurnForce 0 this is -1 and pushes nothing. With TurnForce 1 (hard) it is
                 ' zero and also pushes nothing.
                 Forces(TurnForce - 1, "R")
             ElseIf ((Tire3Health < 120) And (Tire3Health > 90))
-                Forces(4, "T")
+                Forces(4, "T", "B")
                 Forces(TurnForce, "L")
             ElseIf ((Tire3Health < 90) And (Tire3Health > 60))
-                Forces(5, "T")
+                Forces(5, "T", "B")
                 Forces(TurnForce + 1, "L")
             ElseIf ((Tire3Health < 60) And (Tire3Health > 30))
-                Forces(6, "T")
+                Forces(6, "T", "B")
                 Forces(TurnForce + 2, "L")
             ElseIf ((Tire3Health < 30) And (Tire3Health > 0))
-                Forces(7, "T")
+                Forces(7, "T", "B")
                 Forces(TurnForce + 3, "L")
             End If
         End If
@@ -444,28 +444,28 @@ Public Class TiresBehavior
     ''' Mirror of Tire3RBeh for positive steering or slip. It flips from L to R below 120 health.
     ''' </summary>
     Public Shared Sub Tire4LBeh(Optional TurnForce As Integer = 0)
-        AngleY = CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading
+        AngleY = (CurVeh.ForwardVector.ToHeading - CurVeh.Velocity.ToHeading + 540) Mod 360 - 180
         If CurVeh.Speed > 1 And (CurVeh.SteeringScale > 0.1 Or AngleY > 5) Then
             If (Tire4Health < 210 And Tire4Health > 180) Then
-                Forces(1, "T")
+                Forces(1, "T", "B")
                 Forces(TurnForce + 1, "L")
             ElseIf ((Tire4Health < 180) And (Tire4Health > 150))
-                Forces(2, "T")
+                Forces(2, "T", "B")
                 Forces(TurnForce, "L")
             ElseIf ((Tire4Health < 150) And (Tire4Health > 120))
-                Forces(3, "T")
+                Forces(3, "T", "B")
                 Forces(TurnForce - 1, "L")
             ElseIf ((Tire4Health < 120) And (Tire4Health > 90))
-                Forces(4, "T")
+                Forces(4, "T", "B")
                 Forces(TurnForce, "R")
             ElseIf ((Tire4Health < 90) And (Tire4Health > 60))
-                Forces(5, "T")
+                Forces(5, "T", "B")
                 Forces(TurnForce + 1, "R")
             ElseIf ((Tire4Health < 60) And (Tire4Health > 30))
-                Forces(6, "T")
+                Forces(6, "T", "B")
                 Forces(TurnForce + 2, "R")
             ElseIf ((Tire4Health < 30) And (Tire4Health > 0))
-                Forces(7, "T")
+                Forces(7, "T", "B")
                 Forces(TurnForce + 3, "R")
             End If
         End If

@@ -62,63 +62,63 @@ Public Class TiresScript
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Super And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Super And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeHard
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Compacts And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Compacts And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeStock
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Coupes And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Coupes And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeStock
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Emergency And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Emergency And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeStock
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Muscle And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Muscle And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeMuscle
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.OffRoad And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.OffRoad And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeDirt
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Sedans And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.Sedans And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeStock
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.SportsClassics And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.SportsClassics And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeMuscle
                 Else
                     WheelsType = ModdedVehWh
                 End If
             End If
-            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.SUVs And TiresChanged = False And Main.CurVeh <> ModdedVeh Then
+            If Game.Player.Character.LastVehicle.ClassType = VehicleClass.SUVs And TiresChanged = False Then
                 If Main.CurVeh <> ModdedVeh Then
                     WheelsType = WheelsTypeStock
                 Else
@@ -234,16 +234,16 @@ Public Class TiresScript
                     Main.Tire4Health -= TiresSpending.ForwardSpendingVal
                 End If
 
-                ' And binds tighter than Or, so this block runs while (Speed > 6 And Tire2Health > 1)
-                ' Or Tire4Health > 1. Within it, like forward wear, each tire takes side wear only
-                ' while its own health is above 1, so a burst tire pinned at 1 stays there.
-                If Main.CurVeh.Speed > 6 And Main.Tire2Health > 1 Or Main.Tire4Health > 1 Then
+                ' Side wear applies only above speed 6. Within it, like forward wear, each tire takes
+                ' side wear only while its own health is above 1, so a burst tire pinned at 1 stays
+                ' there.
+                If Main.CurVeh.Speed > 6 And (Main.Tire2Health > 1 Or Main.Tire4Health > 1) Then
                     If Main.Tire2Health > 1 Then Main.Tire2Health -= TiresSpending.Tire2LSpendingVal / 5
                     If Main.Tire4Health > 1 Then Main.Tire4Health -= TiresSpending.Tire4LSpendingVal / 5
 
                 End If
-                ' Same grouping as above: (Speed > 6 And Tire1Health > 1) Or Tire3Health > 1.
-                If Main.CurVeh.Speed > 6 And Main.Tire1Health > 1 Or Main.Tire3Health > 1 Then
+                ' Same for the other side.
+                If Main.CurVeh.Speed > 6 And (Main.Tire1Health > 1 Or Main.Tire3Health > 1) Then
                     If Main.Tire1Health > 1 Then Main.Tire1Health -= TiresSpending.Tire1RSpendingVal / 5
                     If Main.Tire3Health > 1 Then Main.Tire3Health -= TiresSpending.Tire3RSpendingVal / 5
 

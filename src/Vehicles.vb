@@ -10,7 +10,7 @@ Public Class Vehicles
 
     ''' <summary>
     ''' Returns the text after InputPar in the [InputGrp] section of CarsDB.ini. Returns Nothing
-    ''' when that section is not found.
+    ''' when that section or the parameter in it is not found.
     ''' </summary>
     Public Shared Function StatsINI(InputGrp As String, InputPar As Object)
         Dim Result As Object
@@ -21,7 +21,7 @@ Public Class Vehicles
 
         Do
             Rec = StatsRead.ReadLine
-            If Rec <> "" Then
+            If Len(Rec) > 1 Then
                 ' Drops the first and last character, so "[Sultan]" compares as "Sultan".
                 Rec = Mid(Rec, 2, Len(Rec) - 2)
             End If
@@ -35,12 +35,14 @@ Public Class Vehicles
             Return Nothing
         End If
 
+        ' The search stops at the next group header or the end of the file, and then the result is
+        ' Nothing.
         Do
             StatName = StatsRead.ReadLine
-        Loop Until InputPar = Left(StatName, Len(InputPar))
+        Loop Until InputPar = Left(StatName, Len(InputPar)) Or Left(StatName, 1) = "[" Or StatsRead.EndOfStream
 
         ' Skips the name and one separator character, so "MaxSpeed=55" gives "55".
-        Result = Mid(StatName, Len(InputPar) + 2)
+        Result = If(InputPar = Left(StatName, Len(InputPar)), Mid(StatName, Len(InputPar) + 2), Nothing)
         StatsRead.Close()
         Return Result
 

@@ -6,6 +6,8 @@ Public Class ChassisTests
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "set EngineHealth 990", "set Speed 200", "hold VehicleBrake", "tick 50", "screen", "tick 1600", "screen", "state")
         Assert.Equal({"255,0,137,117", "255,0,0,0"}, Captures(output, "Brakes.png at 300,683 color (.*)"))
         Assert.Equal("VehicleBrake", Reading(output, "disabled controls"))
+        ' Worn and hot, past the 30 to 45 band that adds a back push: the strongest forward push.
+        Assert.Equal({"ApplyForceRelative 0,1,0 0,0,0 MinForce2 x5"}, Captures(output, "force: (.*)"))
     End Sub
 
     <Fact>

@@ -20,6 +20,22 @@ Public Class EngineTests
         Assert.Equal(Reading(output, "EnginePowerMultiplier"), Reading(output, "EngineTorqueMultiplier"))
     End Sub
 
+    ''' <summary>At 25% engine health the turbo breaks: it stays off, shown in red.</summary>
+    <Fact>
+    Public Sub ABrokenTurboStaysOffWithARedIcon()
+        Dim output As String = Run("vehicle 0x1 Sports 0 0 0", "toggle Turbo on", "set EngineHealth 250", "tick", "screen", "state")
+        Assert.Contains("Turbo.png at 360,683 color 255,255,0,0", output)
+        Assert.Equal("", Reading(output, "toggle mods"))
+    End Sub
+
+    ''' <summary>Below 600 engine health the alternator fails within 2000 ticks; the battery runs down until the engine cuts out.</summary>
+    <Fact>
+    Public Sub AFailedAlternatorDrainsTheBatteryUntilTheEngineCutsOut()
+        Dim output As String = Run("vehicle 0x1 Sedans 0 0 0", "set EngineHealth 500", "tick", "tap VehicleAccelerate", "set CurrentRPM 1", "tick 8000", "screen", "state")
+        Assert.True(Single.Parse(Captures(output, "Onboard voltage = (.*) \(").Last(), Globalization.CultureInfo.InvariantCulture) < 10)
+        Assert.Equal("False", Reading(output, "EngineRunning"))
+    End Sub
+
     ''' <summary>Held at full revs with a damaged body, the antifreeze runs low and the engine overheats and dies.</summary>
     <Fact>
     Public Sub LowAntifreezeOverheatsAndKillsTheEngine()

@@ -38,8 +38,11 @@ Public Module Host
         Using process As Process = Process.Start(info)
             process.StandardInput.Write(String.Join(vbLf, commands) & vbLf)
             process.StandardInput.Close()
-            Dim output As String = process.StandardOutput.ReadToEnd() & process.StandardError.ReadToEnd()
-            process.WaitForExit()
+            ' A run that hangs is stopped after two minutes with what it printed so far.
+            Dim printed As Task(Of String) = process.StandardOutput.ReadToEndAsync()
+            Dim errors As Task(Of String) = process.StandardError.ReadToEndAsync()
+            If Not process.WaitForExit(120000) Then process.Kill()
+            Dim output As String = printed.Result & errors.Result
             Assert.DoesNotContain("stopped", output)
             Assert.DoesNotContain("bad command", output)
             Return output

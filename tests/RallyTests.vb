@@ -13,10 +13,10 @@ Public Class RallyTests
         Assert.Contains("text: Hold handbrake and throttle to start race! (Aqua)", output)
         Assert.Contains("notify: START!", output)
         Assert.Contains(": Checkpoint 1 sprite 280 at -709.4,4400.99,22.43 route", output)
-        Assert.Contains("subtitle: Sector 1 time: m0 s0 ms9", output)
-        Assert.Contains("subtitle: Sector 3 time: m0 s0 ms15", output)
-        Assert.Contains("text: Time: m0 s1 ms12 (Aqua)", output)
-        Assert.Contains("notify: Race done!" & vbLf & "subtitle: Race time: m0 s1 ms15", output)
+        Assert.Contains("subtitle: Sector 1 time: m0 s0 ms6", output)
+        Assert.Contains("subtitle: Sector 3 time: m0 s0 ms12", output)
+        Assert.Contains("text: Time: m0 s1 ms9 (Aqua)", output)
+        Assert.Contains("notify: Race done!" & vbLf & "subtitle: Race time: m0 s1 ms12", output)
         Assert.Equal(3, Count(After(output, "subtitle: Race time"), ": Rally race sprite"))
         Assert.DoesNotContain("Checkpoint", After(output, "subtitle: Race time"))
     End Sub
@@ -32,7 +32,7 @@ Public Class RallyTests
 
     <Fact>
     Public Sub TimerCarriesMillisecondsToSecondsAndSecondsToMinutes()
-        Dim output As String = Run(AtSecondStart, "tick", Started, "tick 27", "screen", "tick", "screen", "tick 1770", "screen")
+        Dim output As String = Run(AtSecondStart, "tick", Started, "tick 28", "screen", "tick", "screen", "tick 1770", "screen")
         Assert.Equal({"m0 s0 ms87", "m0 s1 ms0", "m1 s0 ms0"}, Captures(output, "text: Time: (.*) \(Aqua\)"))
     End Sub
 End Class

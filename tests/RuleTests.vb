@@ -6,6 +6,13 @@ Public Class RuleTests
         Assert.Contains("subtitle: Group General not found in .ini", RunWithIni("[Other]" & vbLf & "RehealthToggle=True" & vbLf, "tick"))
     End Sub
 
+    ''' <summary>A parameter is read from its own group only: the next group or the end of the file ends the search.</summary>
+    <Fact>
+    Public Sub IniParameterOutsideItsGroupIsNotRead()
+        Assert.Contains("money: ", RunWithIni("[General]" & vbLf & "Other=1" & vbLf & "[Sounds]" & vbLf & "RehealthToggle=Loud" & vbLf, "tick", "state"))
+        Assert.Contains("money: ", RunWithIni("[General]" & vbLf & "Other=1" & vbLf, "tick", "state"))
+    End Sub
+
     <Fact>
     Public Sub StoreMoneyChecksAtTheirBounds()
         Dim tyres As String = Run(AtStore, "money 500", "tick", Accept, Down, Accept, "state")

@@ -25,6 +25,10 @@ Public Class StoreTests
         Assert.Contains("notify: Stock tires installed!", output)
         Assert.Contains("notify: You have not enough money!", output)
         Assert.Equal("500", Reading(output, "money"))
+        ' Fixing an engine at 600 costs the 400 it gives back.
+        output = Run(AtStore, "money 1000", "set EngineHealth 600", "tick", Down, Accept, Down, Down, Accept, "state")
+        Assert.Contains("notify: Engine is fixed!", output)
+        Assert.Equal("600", Reading(output, "money"))
     End Sub
 
     <Fact>

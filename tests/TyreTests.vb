@@ -21,14 +21,20 @@ Public Class TyreTests
         Assert.Contains("Hazard.png", burst)
         Assert.Contains("Tire.png at 300,620 color 255,254,1,0", burst)
         Assert.Contains("Tire.png at 300,580 color 255,5,250,0", burst)
+        ' At 5 the handbrake adds no side wear, so the rear tyres wear like the front ones.
+        Dim slow As String = Run("vehicle 0x1 Sports 0 0 0", "set EngineHealth 990", "set Speed 5", "hold VehicleHandbrake", "tick 200", "screen")
+        Assert.Single(Captures(slow, "Tire.png at \S+ color (.*)").Distinct())
     End Sub
 
+    ''' <summary>The worn rear right tyre lifts the back and pushes left; a slide across north counts as a small one.</summary>
     <Fact>
     Public Sub WornRearTyrePushesWhereAFreshFrontTyreDoesNot()
         Dim output As String = Run("vehicle 0x1 Sports 0 0 0", RearTyresWorn, "tick 390", "release VehicleHandbrake",
-                                   "set Speed 10", "set SteeringScale -0.5", "tick", "state")
-        Assert.Contains("force: ApplyForceRelative 0,0,0 -1,0,0 MinForce2 x1", output)
-        Assert.Single(Text.RegularExpressions.Regex.Matches(output, "force: "))
+                                   "set Speed 10", "set SteeringScale -0.5", "tick", "state",
+                                   "set SteeringScale 0", "set ForwardVector 0.087,1,0", "set Velocity -0.087,1,0", "tick", "state")
+        Dim pushes As String() = {"ApplyForceRelative 0,0,1 0,-1,0 MinForce2 x4", "ApplyForceRelative 0,0,0 -1,0,0 MinForce2 x1"}
+        Assert.Equal(pushes, Captures(Before(output, "money: "), "force: (.*)"))
+        Assert.Equal(pushes, Captures(After(output, "money: "), "force: (.*)"))
     End Sub
 
     ''' <summary>Rolling at 3 the engine adds two pushes; hard tyres add a launch push, stock tyres none.</summary>
