@@ -36,7 +36,6 @@ Public Class Engine
     Public Shared Battery As Integer = 0
 
     Public Shared Sub EngineControls()
-        Dim T As Boolean = True
         If Game.IsControlPressed(11, GTA.Control.VehicleBrake) And Game.IsControlJustPressed(11, GTA.Control.VehicleSelectNextWeapon) And Game.Player.Character.IsInVehicle Then
             If NeutralGearMod Then
                 NeutralGearMod = Nothing
@@ -213,9 +212,8 @@ Public Class Engine
                         BatteryA -= 0.0005
                         BatteryV -= 0.18
                     End If
-                ' T is True and Case Nothing matches False, so the two cases split on xenon
-                ' headlights.
-                Case T
+                ' Case Nothing matches False, so the two cases split on xenon headlights.
+                Case True
                     BatteryA -= 0.0004
                     BatteryV -= 0.14
                     If Main.CurVeh.HighBeamsOn Then
