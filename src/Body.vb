@@ -18,9 +18,9 @@ Public Class Body
     ''' </summary>
     Public Shared Sub NeonAndFlhtRear()
         If Main.CurVeh.Acceleration > 0.4 And TiresSpending.VehSpeed > 3 Then
-            GameplayCamera.RelativePitch = CSng(GameplayCamera.RelativePitch + 200 / System.Math.Sqrt(TiresSpending.VehSpeed))
+            GameplayCamera.RelativePitch = GameplayCamera.RelativePitch + 200 / System.Math.Sqrt(TiresSpending.VehSpeed)
         ElseIf TiresSpending.VehSpeed > 0 Then
-            GameplayCamera.RelativePitch = CSng(GameplayCamera.RelativePitch - 200 / System.Math.Sqrt(TiresSpending.VehSpeed))
+            GameplayCamera.RelativePitch = GameplayCamera.RelativePitch - 200 / System.Math.Sqrt(TiresSpending.VehSpeed)
         End If
         Main.CurVeh.GetMod(VehicleMod.Armor)
         ' Once the rear neon is seen on, the toggle latches, and nothing here clears it.
@@ -39,19 +39,19 @@ Public Class Body
                 Main.CurVeh.SetNeonLightsOn(VehicleNeonLight.Front, True)
                 Main.CurVeh.SetNeonLightsOn(VehicleNeonLight.Left, True)
                 Main.CurVeh.SetNeonLightsOn(VehicleNeonLight.Right, True)
-                Engine.BatteryV = CSng(Engine.BatteryV - 0.3)
+                Engine.BatteryV = Engine.BatteryV - 0.3
             End If
         End If
         If Main.CurVeh.BodyHealth < 500 And Main.CurVeh.Speed > 4 Then 'Lost control forces
             Randomize()
             ' The roll is 1–100, plus 5, plus one per 100 points of lost body health. Example:
             ' MaxHealth 1000 and BodyHealth 400 add 11.
-            Dim RanVar5 As Single = CInt(System.Math.Floor(100 * Rnd())) + 1 + ((Main.CurVeh.MaxHealth - Main.CurVeh.BodyHealth) / 100) + 5
+            Dim LossRoll As Single = CInt(System.Math.Floor(100 * Rnd())) + 1 + ((Main.CurVeh.MaxHealth - Main.CurVeh.BodyHealth) / 100) + 5
             Select Case True
-                Case RanVar5 > 50 And RanVar5 <= 90
+                Case LossRoll > 50 And LossRoll <= 90
                     Main.CurVeh.SteeringScale = Main.CurVeh.SteeringScale - CInt(System.Math.Floor(3 * Rnd())) + -1
                     TiresBehavior.DecForceMod(1)
-                Case RanVar5 > 90
+                Case LossRoll > 90
                     Main.CurVeh.SteeringScale = Main.CurVeh.SteeringScale - CInt(System.Math.Floor(3 * Rnd())) + -1
                     TiresBehavior.DecForceMod(2)
                     Main.CurVeh.ApplyForce(RelativeTop)
