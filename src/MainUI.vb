@@ -25,24 +25,24 @@ Public Class MainUI
             UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 8, 1, 200, New Point(270, 680), New Size(30, 30), 0, Color.Red)
         End If
         ' Below speed 4 these stay 0, so the usage points rest at their base positions.
-        Dim Rehealth1 As Single = 0
-        Dim Rehealth2 As Single = 0
-        Dim Rehealth3 As Single = 0
-        Dim Rehealth4 As Single = 0
+        Dim Usage1 As Single = 0
+        Dim Usage2 As Single = 0
+        Dim Usage3 As Single = 0
+        Dim Usage4 As Single = 0
         If Game.Player.Character.LastVehicle.Speed > 4 Then
             ' Squaring a square root returns the input, so each value is (forward × 200 + tire ×
             ' 100) × 3. A negative spending value gives NaN. Example: 0.01 and 0.02 give (2 + 2) ×
             ' 3 = 12 pixels.
-            Rehealth1 = CSng(((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire1RSpendingVal * 100) ^ 2)) * 3)
-            Rehealth2 = CSng(((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire2LSpendingVal * 100) ^ 2)) * 3)
-            Rehealth3 = CSng(((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire3RSpendingVal * 100) ^ 2)) * 3)
-            Rehealth4 = CSng(((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire4LSpendingVal * 100) ^ 2)) * 3)
+            Usage1 = ((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire1RSpendingVal * 100) ^ 2)) * 3
+            Usage2 = ((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire2LSpendingVal * 100) ^ 2)) * 3
+            Usage3 = ((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire3RSpendingVal * 100) ^ 2)) * 3
+            Usage4 = ((System.Math.Sqrt(TiresSpending.ForwardSpendingVal * 200) ^ 2) + (System.Math.Sqrt(TiresSpending.Tire4LSpendingVal * 100) ^ 2)) * 3
             ' The offset is capped at 18, so the usage point never rises above its bar. All four
             ' warnings draw at the same spot.
-            If Rehealth1 > 17.5 Then Rehealth1 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
-            If Rehealth2 > 17.5 Then Rehealth2 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
-            If Rehealth3 > 17.5 Then Rehealth3 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
-            If Rehealth4 > 17.5 Then Rehealth4 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
+            If Usage1 > 17.5 Then Usage1 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
+            If Usage2 > 17.5 Then Usage2 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
+            If Usage3 > 17.5 Then Usage3 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
+            If Usage4 > 17.5 Then Usage4 = 18 : UI.DrawTexture("./Scripts/TiresHealth/RehealthOff.png", 0, 0, 200, New Point(306, 600), New Size(26, 25), 0, Color.FromArgb(200, 255, 255, 255))
         End If
         If Game.Player.Character.IsInVehicle Then
             ' Declared As Object, so the comparisons below are late-bound. This file does not set
@@ -68,19 +68,19 @@ Public Class MainUI
             If Engine.EngTemp > 100 Then UI.DrawTexture("./Scripts/TiresHealth/Overheat.png", 0, 1, 100, New Point(250, 683), New Size(28, 25), 0, Color.RosyBrown)
             ' Red is 255 − health and green is health, so tire health must stay within 0–255 or
             ' FromArgb throws.
-            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 0, 1, 200, New Point(300, 580), New Size(15, 22), 0, Color.FromArgb(255, CInt(255 - Main.Tire1Health), CInt(Main.Tire1Health), 0))
-            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 1, 1, 200, New Point(325, 580), New Size(15, 22), 0, Color.FromArgb(255, CInt(255 - Main.Tire2Health), CInt(Main.Tire2Health), 0))
-            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 2, 1, 200, New Point(300, 620), New Size(15, 22), 0, Color.FromArgb(255, CInt(255 - Main.Tire3Health), CInt(Main.Tire3Health), 0))
-            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 3, 1, 200, New Point(325, 620), New Size(15, 22), 0, Color.FromArgb(255, CInt(255 - Main.Tire4Health), CInt(Main.Tire4Health), 0))
+            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 0, 1, 200, New Point(300, 580), New Size(15, 22), 0, Color.FromArgb(255, 255 - Main.Tire1Health, Main.Tire1Health, 0))
+            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 1, 1, 200, New Point(325, 580), New Size(15, 22), 0, Color.FromArgb(255, 255 - Main.Tire2Health, Main.Tire2Health, 0))
+            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 2, 1, 200, New Point(300, 620), New Size(15, 22), 0, Color.FromArgb(255, 255 - Main.Tire3Health, Main.Tire3Health, 0))
+            UI.DrawTexture("./Scripts/TiresHealth/Tire.png", 3, 1, 200, New Point(325, 620), New Size(15, 22), 0, Color.FromArgb(255, 255 - Main.Tire4Health, Main.Tire4Health, 0))
             UI.DrawTexture("./Scripts/TiresHealth/TireUsageBar.png", 0, 0, 200, New Point(285, 580), New Size(15, 22), 0, Color.FromArgb(255, 255, 255, 255))
             ' The point moves from y 593 at zero usage up to 575 at the 18 cap.
-            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 0, 1, 200, New Point(285, CInt(593 - Rehealth1)), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
+            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 0, 1, 200, New Point(285, 593 - Usage1), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
             UI.DrawTexture("./Scripts/TiresHealth/TireUsageBar.png", 1, 0, 200, New Point(340, 580), New Size(15, 22), 0, Color.FromArgb(255, 255, 255, 255))
-            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 1, 1, 200, New Point(340, CInt(593 - Rehealth2)), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
+            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 1, 1, 200, New Point(340, 593 - Usage2), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
             UI.DrawTexture("./Scripts/TiresHealth/TireUsageBar.png", 2, 0, 200, New Point(285, 620), New Size(15, 22), 0, Color.FromArgb(255, 255, 255, 255))
-            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 2, 1, 200, New Point(285, CInt(633 - Rehealth3)), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
+            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 2, 1, 200, New Point(285, 633 - Usage3), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
             UI.DrawTexture("./Scripts/TiresHealth/TireUsageBar.png", 3, 0, 200, New Point(340, 620), New Size(15, 22), 0, Color.FromArgb(255, 255, 255, 255))
-            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 3, 1, 200, New Point(340, CInt(633 - Rehealth4)), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
+            UI.DrawTexture("./Scripts/TiresHealth/TireUsagePoint.png", 3, 1, 200, New Point(340, 633 - Usage4), New Size(15, 14), 0, Color.FromArgb(255, 255, 255, 255))
         End If
     End Sub
 End Class
