@@ -20,32 +20,32 @@ Public Class DebugMode
         Dim TextETV As New UIText(EngTorqValue, New Point(280, 520), 0.3F, Color.Chocolate) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextETV.Draw()
         ' Tire1 is labelled FL, Tire2 FR, Tire3 RL and Tire4 RR, as in the spending readouts.
-        Dim Dfr As String = "FL health = " & System.Math.Round(Main.Tire1Health, 1)
-        Dim TextDFR As New UIText(Dfr, New Point(170, 50), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
-        TextDFR.Draw()
-        Dim Dfl As String = "FR health = " & System.Math.Round(Main.Tire2Health, 1)
-        Dim TextDFL As New UIText(Dfl, New Point(170, 75), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        Dim Dfl As String = "FL health = " & System.Math.Round(Main.Tire1Health, 1)
+        Dim TextDFL As New UIText(Dfl, New Point(170, 50), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDFL.Draw()
-        Dim Drr As String = "RL health = " & System.Math.Round(Main.Tire3Health, 1)
-        Dim TextDRR As New UIText(Drr, New Point(170, 100), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
-        TextDRR.Draw()
-        Dim Drl As String = "RR health = " & System.Math.Round(Main.Tire4Health, 1)
-        Dim TextDRL As New UIText(Drl, New Point(170, 125), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        Dim Dfr As String = "FR health = " & System.Math.Round(Main.Tire2Health, 1)
+        Dim TextDFR As New UIText(Dfr, New Point(170, 75), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        TextDFR.Draw()
+        Dim Drl As String = "RL health = " & System.Math.Round(Main.Tire3Health, 1)
+        Dim TextDRL As New UIText(Drl, New Point(170, 100), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextDRL.Draw()
+        Dim Drr As String = "RR health = " & System.Math.Round(Main.Tire4Health, 1)
+        Dim TextDRR As New UIText(Drr, New Point(170, 125), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        TextDRR.Draw()
         ' Each spending readout adds ForwardSpendingVal to the tire value, the same sum MainUI
         ' scales for the usage point.
-        Dim STR As String = "FL spending = " & System.Math.Round(TiresSpending.Tire1RSpendingVal + TiresSpending.ForwardSpendingVal, 3)
-        Dim TextSTR As New UIText(STR, New Point(10, 50), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
-        TextSTR.Draw()
-        Dim STL As String = "FR spending = " & System.Math.Round(TiresSpending.Tire2LSpendingVal + TiresSpending.ForwardSpendingVal, 3)
-        Dim TextSTL As New UIText(STL, New Point(10, 75), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
-        TextSTL.Draw()
-        Dim SRR As String = "RL spending = " & System.Math.Round(TiresSpending.Tire3RSpendingVal + TiresSpending.ForwardSpendingVal, 3)
-        Dim TextSRR As New UIText(SRR, New Point(10, 100), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
-        TextSRR.Draw()
-        Dim SRL As String = "RR spending = " & System.Math.Round(TiresSpending.Tire4LSpendingVal + TiresSpending.ForwardSpendingVal, 3)
-        Dim TextSRL As New UIText(SRL, New Point(10, 125), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        Dim SFL As String = "FL spending = " & System.Math.Round(TiresSpending.Tire1RSpendingVal + TiresSpending.ForwardSpendingVal, 3)
+        Dim TextSFL As New UIText(SFL, New Point(10, 50), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        TextSFL.Draw()
+        Dim SFR As String = "FR spending = " & System.Math.Round(TiresSpending.Tire2LSpendingVal + TiresSpending.ForwardSpendingVal, 3)
+        Dim TextSFR As New UIText(SFR, New Point(10, 75), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        TextSFR.Draw()
+        Dim SRL As String = "RL spending = " & System.Math.Round(TiresSpending.Tire3RSpendingVal + TiresSpending.ForwardSpendingVal, 3)
+        Dim TextSRL As New UIText(SRL, New Point(10, 100), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
         TextSRL.Draw()
+        Dim SRR As String = "RR spending = " & System.Math.Round(TiresSpending.Tire4LSpendingVal + TiresSpending.ForwardSpendingVal, 3)
+        Dim TextSRR As New UIText(SRR, New Point(10, 125), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
+        TextSRR.Draw()
         ' Health values are rounded to whole numbers, and brake temperature to one decimal.
         Dim ENGHealth As String = "Engine health = " & System.Math.Round(Main.CurVeh.EngineHealth)
         Dim TextENGHealth As New UIText(ENGHealth, New Point(10, 150), 0.4F, Color.Red) With {.Font = GTA.Font.ChaletLondon, .Enabled = True}
