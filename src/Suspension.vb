@@ -107,34 +107,34 @@ Public Class Suspension
                 TiresBehavior.AccForceMod(1)
             End If
         End If
-        ' FromArgb takes red, green, blue, so 6 is red, 5 green and 4 blue. At temperature 5, blue
-        ' is 212 and green is 42. Red reaches 255 at 62.5 degrees.
-        Dim VertexColor4, VertexColor5, VertexColor6 As Long
+        ' The brakes icon colour. At temperature 5, blue is 212 and green is 42. Red reaches 255 at
+        ' 62.5 degrees.
+        Dim BrakeBlue, BrakeGreen, BrakeRed As Long
         If BrakeTemp < 30 Then
-            VertexColor4 = CLng(253.9 - (BrakeTemp * 8.466))
+            BrakeBlue = CLng(253.9 - (BrakeTemp * 8.466))
         Else
-            VertexColor4 = 0
+            BrakeBlue = 0
         End If
         If BrakeTemp > 30 Then
-            VertexColor5 = CLng(255 - (BrakeTemp * 1.55) - ((1000 - BrakeHealth) / 10))
+            BrakeGreen = CLng(255 - (BrakeTemp * 1.55) - ((1000 - BrakeHealth) / 10))
         Else
-            VertexColor5 = CLng(BrakeTemp * 8.466)
+            BrakeGreen = CLng(BrakeTemp * 8.466)
         End If
         If BrakeTemp > 50 Then
-            VertexColor6 = CLng(BrakeTemp * 4.08)
+            BrakeRed = CLng(BrakeTemp * 4.08)
         Else
-            VertexColor6 = 0
+            BrakeRed = 0
         End If
         ' Wear below 700 replaces the heat-based red. Example: 700 gives 252.
         If BrakeHealth < 700 Then
-            VertexColor6 = CLng((BrakeHealth * 0.36))
+            BrakeRed = CLng((BrakeHealth * 0.36))
         End If
         ' Only red is clamped here. FromArgb rejects any channel outside 0–255.
-        If VertexColor6 > 254 Then VertexColor6 = 255
+        If BrakeRed > 254 Then BrakeRed = 255
         If Game.Player.Character.IsInVehicle Then
             If BrakeHealth > 100 Then
                 UI.DrawTexture("./Scripts/TiresHealth/Brakes.png", 1, 1, 200, New Point(300, 683), New Size(25, 25), 0,
-            Color.FromArgb(255, CInt(VertexColor6), CInt(VertexColor5), CInt(VertexColor4)))
+            Color.FromArgb(255, CInt(BrakeRed), CInt(BrakeGreen), CInt(BrakeBlue)))
             Else
                 UI.DrawTexture("./Scripts/TiresHealth/Brakes.png", 1, 1, 200, New Point(300, 683), New Size(25, 25), 0,
             Color.FromArgb(255, 0, 0, 0))
