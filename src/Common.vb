@@ -262,30 +262,30 @@ Public Class INIUsing
         Dim CONFIG_FILE As New IO.StreamReader(".\Scripts\TiresHealth.ini", System.Text.Encoding.UTF8)
         Dim INIString As String = CONFIG_FILE.ReadToEnd
         CONFIG_FILE.Close()
-        Dim a As Integer
-        Dim b As String
+        Dim ParPos As Integer
+        Dim OldValue As String
         Dim INIwriter
         ' Contains matches the group name anywhere in the file text, not just in a header.
         If INIString.Contains(InputGrp) Then 'Join Group
-            a = INIString.IndexOf(InputPar, INIString.IndexOf(InputGrp) + InputGrp.Length + 1)
+            ParPos = INIString.IndexOf(InputPar, INIString.IndexOf(InputGrp) + InputGrp.Length + 1)
 
             ' A parameter not yet in the file goes on the line after the group header.
-            If a = -1 Then
+            If ParPos = -1 Then
                 INIString = INIString.Insert(INIString.IndexOf(InputGrp) + InputGrp.Length + 3, "`" & InputPar & "=" & ParVal & vbCrLf)
                 GTA.UI.Notify("Parameter " + InputPar + " set to " + ParVal)
                 ' Three characters past the name is the next line's backtick only when the value is
                 ' empty (= then CR LF), so the value is inserted right after =.
-            ElseIf INIString.Substring(a + InputPar.Length + 3, 1) = "`" Then
-                INIString = INIString.Insert(a + InputPar.Length + 1, ParVal)
+            ElseIf INIString.Substring(ParPos + InputPar.Length + 3, 1) = "`" Then
+                INIString = INIString.Insert(ParPos + InputPar.Length + 1, ParVal)
 
                 GTA.UI.Notify("Inserted")
             Else
                 ' The old value runs from after = to the end of its line, and only it is replaced.
-                b = INIString.Substring(a + InputPar.Length + 1, INIString.IndexOf(vbCrLf, a) - a - InputPar.Length - 1)
+                OldValue = INIString.Substring(ParPos + InputPar.Length + 1, INIString.IndexOf(vbCrLf, ParPos) - ParPos - InputPar.Length - 1)
 
-                INIString = Left(INIString, a + InputPar.Length) & Replace(INIString, b, ParVal, a + InputPar.Length + 1, 1)
+                INIString = Left(INIString, ParPos + InputPar.Length) & Replace(INIString, OldValue, ParVal, ParPos + InputPar.Length + 1, 1)
 
-                GTA.UI.Notify("Replaced " + b + " to " + ParVal)
+                GTA.UI.Notify("Replaced " + OldValue + " to " + ParVal)
             End If
 
             ' False overwrites the whole file with the edited text.
