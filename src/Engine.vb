@@ -222,14 +222,14 @@ Public Class Engine
                     End If
             End Select
         End If
-        Dim U As New UIText(System.Math.Round(BatteryA, 1), New Point(280, 520), 0.3, Drawing.Color.Chocolate)
-        U.Font = GTA.Font.ChaletLondon
-        U.Enabled = Nothing
-        U.Draw()
-        Dim U2 As New UIText("Onboard voltage = " & System.Math.Round(OnboardV, 2).ToString, New Point(280, 540), 0.3, Drawing.Color.Chocolate)
-        U2.Font = GTA.Font.ChaletLondon
-        U2.Enabled = True
-        U2.Draw()
+        Dim BatteryAText As New UIText(System.Math.Round(BatteryA, 1), New Point(280, 520), 0.3, Drawing.Color.Chocolate)
+        BatteryAText.Font = GTA.Font.ChaletLondon
+        BatteryAText.Enabled = Nothing
+        BatteryAText.Draw()
+        Dim OnboardVText As New UIText("Onboard voltage = " & System.Math.Round(OnboardV, 2).ToString, New Point(280, 540), 0.3, Drawing.Color.Chocolate)
+        OnboardVText.Font = GTA.Font.ChaletLondon
+        OnboardVText.Enabled = True
+        OnboardVText.Draw()
     End Sub
     Public Shared Sub EngineTemperature()
         If Main.CurVeh.EngineRunning = Nothing And EngTemp > StockTemp Then
