@@ -478,7 +478,7 @@ Public Class Menus
                 ElseIf EngineM.CurrentSelection = 2 Then
                     ' The charge is the health the repair gives back, taken before it is restored.
                     If Game.Player.Character.LastVehicle.EngineHealth < 1000 Then
-                        Game.Player.Money = CInt(Game.Player.Money - (Main.CurVeh.MaxHealth - Main.CurVeh.EngineHealth))
+                        Game.Player.Money = Game.Player.Money - (Main.CurVeh.MaxHealth - Main.CurVeh.EngineHealth)
                         Main.CurVeh.EngineHealth = 1000
                         UI.Notify("Engine is fixed!")
                     End If
