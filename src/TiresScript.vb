@@ -237,13 +237,13 @@ Public Class TiresScript
                 ' Side wear applies only above speed 6. Within it, like forward wear, each tire takes
                 ' side wear only while its own health is above 1, so a burst tire pinned at 1 stays
                 ' there.
-                If Main.CurVeh.Speed > 6 And (Main.Tire2Health > 1 Or Main.Tire4Health > 1) Then
+                If Main.CurVeh.Speed > 6 Then
                     If Main.Tire2Health > 1 Then Main.Tire2Health -= TiresSpending.Tire2LSpendingVal / 5
                     If Main.Tire4Health > 1 Then Main.Tire4Health -= TiresSpending.Tire4LSpendingVal / 5
 
                 End If
                 ' Same for the other side.
-                If Main.CurVeh.Speed > 6 And (Main.Tire1Health > 1 Or Main.Tire3Health > 1) Then
+                If Main.CurVeh.Speed > 6 Then
                     If Main.Tire1Health > 1 Then Main.Tire1Health -= TiresSpending.Tire1RSpendingVal / 5
                     If Main.Tire3Health > 1 Then Main.Tire3Health -= TiresSpending.Tire3RSpendingVal / 5
 
